@@ -6,6 +6,24 @@ Public Class frmUnica
     Public WithEvents NuevoFTP As FTPclient
     Dim PROSCalc As Threading.Thread
 
+    Private Sub frmUnica_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim Config As System.Collections.Specialized.NameValueCollection = System.Configuration.ConfigurationManager.AppSettings
+        NuevoFTP = New FTPclient(Config("ServidorFTP"), Config("UsuarioFTP"), Config("ClaveFTP"))
+        Try
+            ArcZIP = NuevoFTP.ListDirectoryDetail(Config("DirectorioFTP")).Find(Function(Arc) LCase(Arc.Filename) Like "*.zip")
+        Catch ex As Exception
+            lbMensaje.Text = "No se pudo conectar con el servidor de actualizaciones"
+            Exit Sub
+        End Try
+        If ArcZIP Is Nothing Then
+            lbMensaje.Text = "No hay actualizaciones disponibles"
+            Exit Sub
+        End If
+        TamArcZIP = ArcZIP.Size
+        rtbInfoAct.Text = "Archivo: " & ArcZIP.Filename & vbCrLf & "Tamaño:  " & TamArcZIP & " bytes" & vbCrLf & "Fecha:   " & ArcZIP.FileDateTime
+        btIniciar.Enabled = True
+    End Sub
+
     Private Sub Unica_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If PROSCalc Is Nothing Then
             Exit Sub
@@ -169,7 +187,7 @@ Public Class frmUnica
     Private Sub NuevoFTP_Recibido(ByVal Bytes As Integer) Handles NuevoFTP.Recibido
         Dim Avance As Double
         If TamArcZIP = 0 Then Exit Sub
-        Avance = 100 * Bytes / (TamArcZIP)
+        Avance = 100.0 * Bytes / (TamArcZIP)
         If Avance > 100 Then Avance = 100
         If Avance < 0 Then Avance = 0
         ActualAvance(Avance)
