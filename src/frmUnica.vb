@@ -12,7 +12,7 @@ Public Class frmUnica
         Try
             ArcZIP = NuevoFTP.ListDirectoryDetail(Config("DirectorioFTP")).Find(Function(Arc) LCase(Arc.Filename) Like "*.zip")
         Catch ex As Exception
-            lbMensaje.Text = "No se pudo conectar con el servidor de actualizaciones"
+            lbMensaje.Text = "No se pudo conectar con el servidor"
             Exit Sub
         End Try
         If ArcZIP Is Nothing Then

@@ -1,5 +1,5 @@
 Namespace My.Resources
-    'Recursos de la aplicación (My Project\Resources.resx).
+    'Recursos de la aplicación (Resources.resx).
     Friend Module Resources
         Friend ReadOnly Property ProgCalculo() As System.Drawing.Bitmap
             Get
