@@ -67,8 +67,8 @@ Public Class frmUnica
         btCancelar.Cursor = Cursors.Default
         TiempoINI = Now
         PROSCalc = New Thread(AddressOf DESCARGAR)
-        PROSCalc.Start()
         FinDesc = False
+        PROSCalc.Start()
         ' Esperando que el Hilo de descarga finalize
         While Not FinDesc
             Application.DoEvents()

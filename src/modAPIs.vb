@@ -84,6 +84,7 @@ Module modAPIs
 
         'Terminar el proceso "preguntado"
         lResul = TerminateProcess(lByte, 0)
+        CloseHandle(lByte)
 
         ' True only when TerminateProcess succeeds; a handle <= 0 returns False without any call.
         If lResul <> 0 Then
@@ -117,6 +118,8 @@ Module modAPIs
 
     Private Declare Function TerminateProcess Lib "kernel32" (ByVal hProcess As Integer, _
     ByVal uExitCode As Integer) As Integer
+
+    Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Integer) As Integer
 
 
     Public Function RespondeAPP(ByVal Aplicacion As APLI_EJEC) As Boolean
