@@ -32,7 +32,7 @@ Public Class frmUnica
             Exit Sub
         End If
         Dim Resp As Integer
-        Resp = MsgBox(FormatearSTR("Se estan descargando archivos del servidor. ¿Desea suspender la descarga y finalizar la aplicación?", 50), MsgBoxStyle.Critical + MsgBoxStyle.YesNo + MsgBoxStyle.Question, "EVSAVAN-GIS")
+        Resp = MsgBox(FormatearSTR("Se estan descargando archivos del servidor. ¿Desea suspender la descarga y finalizar la aplicación?", 50), MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "EVSAVAN-GIS")
         If Resp = MsgBoxResult.Yes Then
             PROSCalc.Abort()
             End
@@ -49,7 +49,7 @@ Public Class frmUnica
         'Verifica que el aplicativo no se encuentre ejecuando
         Aplicativo = BuscarAPP("EVSAVAN-GIS", "", -1)
         While Aplicativo.Handle > 0
-            Resp = MsgBox(FormatearSTR("EVSAVAN-GIS se encuentra en ejecución, es necesario detener la ejecucion para continuar. Cierre la aplicación y reintente!", 50), MsgBoxStyle.Critical + MsgBoxStyle.OkCancel + MsgBoxStyle.YesNo, "EVSAVAN-GIS")
+            Resp = MsgBox(FormatearSTR("EVSAVAN-GIS se encuentra en ejecución, es necesario detener la ejecucion para continuar. Cierre la aplicación y reintente!", 50), MsgBoxStyle.Critical + MsgBoxStyle.RetryCancel, "EVSAVAN-GIS")
             If Resp = MsgBoxResult.Cancel Then
                 Exit Sub
             End If
