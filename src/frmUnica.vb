@@ -4,7 +4,7 @@ Imports System.IO
 
 Public Class frmUnica
     Public WithEvents NuevoFTP As FTPclient
-    Dim PROSCalc As Threading.Thread
+    Dim HiloDescarga As Threading.Thread
 
     Private Sub frmUnica_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim Config As System.Collections.Specialized.NameValueCollection = System.Configuration.ConfigurationManager.AppSettings
@@ -25,16 +25,16 @@ Public Class frmUnica
     End Sub
 
     Private Sub Unica_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If PROSCalc Is Nothing Then
+        If HiloDescarga Is Nothing Then
             Exit Sub
         End If
-        If PROSCalc.ThreadState = ThreadState.Stopped Or PROSCalc.ThreadState = ThreadState.Aborted Then
+        If HiloDescarga.ThreadState = ThreadState.Stopped Or HiloDescarga.ThreadState = ThreadState.Aborted Then
             Exit Sub
         End If
         Dim Resp As Integer
         Resp = MsgBox(FormatearSTR("Se estan descargando archivos del servidor. ¿Desea suspender la descarga y finalizar la aplicación?", 50), MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "EVSAVAN-GIS")
         If Resp = MsgBoxResult.Yes Then
-            PROSCalc.Abort()
+            HiloDescarga.Abort()
             End
         End If
         e.Cancel = True
@@ -44,7 +44,7 @@ Public Class frmUnica
     Private Sub btIniciar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btIniciar.Click
         Dim Aplicativo As APLI_EJEC
         Dim Resp As Integer
-        Dim MensajeInstallMSI As String = ""
+        Dim MensajeFallidos As String = ""
 
         'Verifica que el aplicativo no se encuentre ejecuando
         Aplicativo = BuscarAPP("EVSAVAN-GIS", "", -1)
@@ -66,14 +66,14 @@ Public Class frmUnica
         rtbInfoAct.Cursor = Cursors.WaitCursor
         btCancelar.Cursor = Cursors.Default
         TiempoINI = Now
-        PROSCalc = New Thread(AddressOf DESCARGAR)
+        HiloDescarga = New Thread(AddressOf DESCARGAR)
         FinDesc = False
-        PROSCalc.Start()
+        HiloDescarga.Start()
         ' Esperando que el Hilo de descarga finalize
         While Not FinDesc
             Application.DoEvents()
         End While
-        PROSCalc.Abort()
+        HiloDescarga.Abort()
         tmCronos.Enabled = False
 
         If TamArcZIP = 0 Then Exit Sub
@@ -111,7 +111,7 @@ Public Class frmUnica
             Try
                 My.Computer.FileSystem.CopyDirectory(Directorios(i), Dirdest, True)
             Catch ex As Exception
-                MensajeInstallMSI = MensajeInstallMSI & vbNewLine & "* Dirtectorio: " & Dirdest
+                MensajeFallidos = MensajeFallidos & vbNewLine & "* Dirtectorio: " & Dirdest
             End Try
             My.Computer.FileSystem.DeleteDirectory(Directorios(i), FileIO.DeleteDirectoryOption.DeleteAllContents)
             pbProgreso.Value = 100 * i / Directorios.Count
@@ -124,7 +124,7 @@ Public Class frmUnica
             Try
                 My.Computer.FileSystem.CopyFile(Archivos(i), Dirdest, True)
             Catch ex As Exception
-                MensajeInstallMSI = MensajeInstallMSI & vbNewLine & "* Archivo: " & Dirdest
+                MensajeFallidos = MensajeFallidos & vbNewLine & "* Archivo: " & Dirdest
             End Try
             My.Computer.FileSystem.DeleteFile(Archivos(i))
             pbProgreso.Value = 100 * i / Archivos.Count
@@ -134,13 +134,13 @@ Public Class frmUnica
         My.Computer.FileSystem.DeleteFile(DirTmp & ArcZIP.Filename)
 
         pbProgreso.Visible = False
-        If MensajeInstallMSI = "" Then
+        If MensajeFallidos = "" Then
             lbMensaje.Text = "Proceso finalizado satisfactoriamente"
             Resp = MsgBox(FormatearSTR("El sistema ha sido actualizado, Satisfactoriamente. Desea iniciar EVSAVAN-GIS?", 50), MsgBoxStyle.Question + MsgBoxStyle.YesNo, "EVSAVAN-GIS")
         Else
             lbMensaje.Text = "Proceso finalizado con algunos errores"
 
-            Resp = MsgBox(FormatearSTR("Los siguientes archivos no pudieron ser actualizados:" & MensajeInstallMSI, 50), MsgBoxStyle.Exclamation, "EVSAVAN-GIS")
+            Resp = MsgBox(FormatearSTR("Los siguientes archivos no pudieron ser actualizados:" & MensajeFallidos, 50), MsgBoxStyle.Exclamation, "EVSAVAN-GIS")
             Resp = MsgBox(FormatearSTR("El sistema ha sido actualizado, parcialmente. Es necesario que verifique los resultados y reintente si es necesario. Desea iniciar EVSAVAN-GIS?", 50), MsgBoxStyle.Question + MsgBoxStyle.YesNo, "EVSAVAN-GIS")
         End If
         If Resp = MsgBoxResult.Yes Then

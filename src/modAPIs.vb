@@ -70,7 +70,7 @@ Module modAPIs
     End Function
 
     Public Function FinalizarAPP(ByVal lHwnd As Long) As Boolean
-        Dim ID_Proc As Integer = 1, lByte As Integer
+        Dim ID_Proc As Integer = 1, hProceso As Integer
         Dim lResul As Integer
 
         If lHwnd <= 0 Then
@@ -80,11 +80,11 @@ Module modAPIs
         'Obtener el ID del proceso
         lResul = GetWindowThreadProcessId(lHwnd, ID_Proc)
 
-        lByte = OpenProcess(PROCESS_ALL_ACCESS, 0, ID_Proc)
+        hProceso = OpenProcess(PROCESS_ALL_ACCESS, 0, ID_Proc)
 
         'Terminar el proceso "preguntado"
-        lResul = TerminateProcess(lByte, 0)
-        CloseHandle(lByte)
+        lResul = TerminateProcess(hProceso, 0)
+        CloseHandle(hProceso)
 
         ' True only when TerminateProcess succeeds; a handle <= 0 returns False without any call.
         If lResul <> 0 Then
@@ -104,7 +104,7 @@ Module modAPIs
     Private Declare Function GetWindowThreadProcessId Lib "user32" (ByVal hwnd As Integer, ByRef lpdwProcessId As Integer) As Integer
 
     Private Declare Function EnumWindows Lib "user32" Alias _
-    "EnumWindows" (ByVal lpEnumFunc As SubClassProcDelegate, ByVal lParam As Integer) As Integer
+    "EnumWindows" (ByVal lpEnumFunc As EnumWindowsProcDelegate, ByVal lParam As Integer) As Integer
 
     Private Declare Function SendMessageTimeout Lib "user32" Alias "SendMessageTimeoutA" _
     (ByVal hwnd As Integer, ByVal msg As Integer, ByVal wParam As Integer, _
@@ -203,10 +203,10 @@ Module modAPIs
 
     Private Declare Function InternetGetConnectedState Lib "wininet.dll" (ByRef lpdwFlags As Integer, ByVal dwReserved As Integer) As Integer
 
-    Delegate Function SubClassProcDelegate(ByVal hwnd As Integer, ByVal lpData As Integer) As Integer
+    Delegate Function EnumWindowsProcDelegate(ByVal hwnd As Integer, ByVal lpData As Integer) As Integer
 
     Public Function CONEX_INTERNET() As Boolean
-        Dim SPC As System.Net.WebResponse
+        Dim RESPUESTA As System.Net.WebResponse
         Dim SOLICITUD As System.Net.WebRequest
         Dim URL As Uri
 
@@ -215,10 +215,10 @@ Module modAPIs
         SOLICITUD = System.Net.WebRequest.Create(URL)
 
         Try
-            SPC = SOLICITUD.GetResponse()
+            RESPUESTA = SOLICITUD.GetResponse()
 
-            If Not IsNothing(SPC) Then
-                SPC.Close()
+            If Not IsNothing(RESPUESTA) Then
+                RESPUESTA.Close()
             End If
 
             SOLICITUD = Nothing
@@ -226,8 +226,8 @@ Module modAPIs
 
         Catch
 
-            If Not IsNothing(SPC) Then
-                SPC.Close()
+            If Not IsNothing(RESPUESTA) Then
+                RESPUESTA.Close()
             End If
 
             SOLICITUD = Nothing
