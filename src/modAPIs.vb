@@ -133,17 +133,16 @@ Module modAPIs
 
         PROC1.Refresh()
 
-        Dim Timer As Single
+        Dim Inicio As Single
         RespondeAPP = PROC1.Responding
 
-        Timer = DateAndTime.Timer
+        Inicio = DateAndTime.Timer
         ' Timer counts seconds since midnight, so Abs makes a rollover end the wait instead of
         ' looping on; otherwise Responding is polled for up to 5 seconds.
-        Do While Math.Abs(DateAndTime.Timer - Timer) < 5
+        Do While Math.Abs(DateAndTime.Timer - Inicio) < 5
             Application.DoEvents()
             RespondeAPP = PROC1.Responding
             If RespondeAPP Then
-                RespondeAPP = True
                 Exit Function
             End If
         Loop
@@ -282,7 +281,6 @@ Module modAPIs
         Else
             NombreFILE = Archivo
         End If
-        NombreFILE = NombreFILE
     End Function
 
     Public Function BuscaReemplaza(ByVal Cadena As String, Optional ByVal Key As String = ",", Optional ByVal Sal As String = ".") As String
