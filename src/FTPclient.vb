@@ -41,8 +41,8 @@ Namespace Utilities.FTP
         Public Function Download(ByVal File As FTPfileInfo, ByVal localFilename As String, ByVal PermitOverwrite As Boolean) As Boolean
             Dim Bloque(8191) As Byte
             Dim Leidos As Integer, Total As Integer
+            If IO.File.Exists(localFilename) And Not PermitOverwrite Then Return False
             Try
-                If IO.File.Exists(localFilename) And Not PermitOverwrite Then Throw New IO.IOException("Ya existe " & localFilename)
                 Using Resp As WebResponse = GetRequest(File.FullName, WebRequestMethods.Ftp.DownloadFile).GetResponse(), Origen As IO.Stream = Resp.GetResponseStream(), Destino As New IO.FileStream(localFilename, IO.FileMode.Create)
                     Do
                         Leidos = Origen.Read(Bloque, 0, Bloque.Length)
